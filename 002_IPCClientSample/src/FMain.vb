@@ -45,6 +45,8 @@ Public Class FMain
     End Sub
 
     Private Sub InternalDestroy()
+        ' The form can be disposed twice (Application.Exit closes it, then disposes it).
+        If _client Is Nothing Then Return
         ' Disconnect reads _client, so it has to run before the client is disposed and cleared.
         Disconnect()
 

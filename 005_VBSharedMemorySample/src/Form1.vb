@@ -84,7 +84,9 @@ _shWEstring.Write(txtSWE.Text)
 End Sub
 
 Private Sub _shWEstring_ValueChanged(sender As Object, e As EventArgs)
-txtSWE.Text = _shWEstring.Read()
+' Raised on the event's watcher thread: the box is set on the form's own thread.
+Dim v_text As String = _shWEstring.Read()
+Me.BeginInvoke(New MethodInvoker(Sub() txtSWE.Text = v_text))
 End Sub
 
 Private Sub btnWrite_Click(sender As Object, e As EventArgs) Handles btnWrite.Click

@@ -37,6 +37,41 @@ Friend Module Helper
         End If
     End Function
 
+    Public Function UTF8StringToBytes(ByVal text As String) As Byte()
+        Return System.Text.Encoding.UTF8.GetBytes(text)
+    End Function
+
+    ''' <summary>
+    ''' A missing buffer (no reply) reads as an empty string.
+    ''' </summary>
+    Public Function UTF8BytesToString(ByVal buffer() As Byte) As String
+        If buffer Is Nothing Then Return String.Empty
+        Return System.Text.Encoding.UTF8.GetString(buffer)
+    End Function
+
+    ''' <summary>
+    ''' Copies a structure (e.g. a Decimal, 16 bytes) into a byte array of its unmanaged size.
+    ''' </summary>
+    Public Function StructToBytes(ByVal value As Object) As Byte()
+        Dim buffer(Marshal.SizeOf(value) - 1) As Byte
+        Dim handle As GCHandle = GCHandle.Alloc(buffer, GCHandleType.Pinned)
+        Try
+            Marshal.StructureToPtr(value, handle.AddrOfPinnedObject, False)
+        Finally
+            handle.Free()
+        End Try
+        Return buffer
+    End Function
+
+    Public Function BytesToStruct(ByVal buffer() As Byte, ByVal structtype As Type) As Object
+        Dim handle As GCHandle = GCHandle.Alloc(buffer, GCHandleType.Pinned)
+        Try
+            Return Marshal.PtrToStructure(handle.AddrOfPinnedObject, structtype)
+        Finally
+            handle.Free()
+        End Try
+    End Function
+
 #Region "Win32 functions"
 
     <DllImport("kernel32", SetLastError:=True)> _

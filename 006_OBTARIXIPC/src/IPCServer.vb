@@ -401,6 +401,8 @@ Public Class CannotConnectToIPCServerException
     End Sub
 End Class
 
+Public Delegate Sub ClientDataReceivedHandler(ByVal sender As Object, ByRef e As ClientDataReceivedEventArgs)
+
 Public Class ClientDataReceivedEventArgs
     Inherits PipeDataEventArgs
     Private _clientname As String

@@ -24,7 +24,7 @@ Public MustInherit Class MemoryObject
     Private Const OFFSET_HIGH As Integer = 0
     Private Const OFFSET_LOW As Integer = 0
     Private Const ACCESS_ALL As Integer = 0
-    Private Const OWN_MUTEX_NO As Integer = &HFFFFFFFF
+    Private Const OWN_MUTEX_NO As Integer = 0
     Private Const WAIT_MAX_MUTEX As Integer = 5000
     Private Const SEMAPHORE_ACCESS_FULL As Integer = &HFFFFFFFF
     Private Const SEMAPHORE_CANT_INHERIT As Integer = &HFFFFFFFF
@@ -201,8 +201,8 @@ Public MustInherit Class MemoryObject
         End If
 
         'namapuj pamet
-        _mapsize = buffersize
-        MemoryMap(_sharedname, buffersize)
+        _mapsize = buffersize + SIZE_INTEGER
+        MemoryMap(_sharedname, _mapsize)
 
         'precti delku bufferu
         PeekBufferLenght()
