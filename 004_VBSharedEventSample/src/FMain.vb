@@ -60,7 +60,8 @@ Public Class FMain
     End Sub
 
     Private Sub _shevent_EventRaised(ByVal sender As Object, ByVal e As System.EventArgs)
-        AppendInfo("Event raised!")
+        ' Raised on the event's watcher thread: the line is added on the form's own thread.
+        Me.BeginInvoke(New MethodInvoker(Sub() AppendInfo("Event raised!")))
     End Sub
 
 #End Region

@@ -559,7 +559,7 @@ Namespace SharedMemory
 #Region "Methods"
 
         Public Sub New(ByVal sharename As String, Optional ByVal maxsemaphorescount As Integer = 15)
-            MyBase.New(sharename, 1, maxsemaphorescount)
+            MyBase.New(sharename, 2, maxsemaphorescount)
         End Sub
 
         Public Sub Write(ByVal value As Byte)
