@@ -17,13 +17,12 @@ Public Class IPCFormsTests
             FindControl(client, "txtCommand").Text = "hello"
             Click(client, "btnSendCommand")
             Assert.Contains("Server returned: * 5 OK", clientOut.Text)
-            Assert.Contains("Data received from 'mytestclient_", serverOut.Text)
-            Assert.Contains("data length: 5", serverOut.Text)
-            Assert.Contains("data: 'hello'", serverOut.Text)
+            Assert.True(WaitFor(Function() serverOut.Text.Contains("data: 'hello'"), pump:=True))
+            Assert.Matches("Data received from 'mytestclient_\d+'\s+data length: 5\s+data: 'hello'", serverOut.Text)
 
             FindControl(server, "txtCommand").Text = "to all"
             Click(server, "btnSendCommand")
-            Assert.True(WaitFor(Function() clientOut.Text.Contains("data: 'to all'")))
+            Assert.True(WaitFor(Function() clientOut.Text.Contains("data: 'to all'"), pump:=True))
 
             Click(client, "btnDisconnect")
             Assert.Contains("Client is disconnected to server!", clientOut.Text)

@@ -89,6 +89,11 @@ Public Class FMain
     End Sub
 
     Private Sub AppendInfo(ByVal text As String)
+        ' Data comes on the pipe threads: the line is added on the form's own thread.
+        If txtOut.InvokeRequired Then
+            txtOut.BeginInvoke(New MethodInvoker(Sub() AppendInfo(text)))
+            Return
+        End If
         txtOut.AppendText(text + vbCrLf)
     End Sub
 
