@@ -46,7 +46,7 @@ struct sync { int32_t a, b; };
 struct kobj {
     enum kind kind;
     volatile int closed;
-    char name[108];
+    char name[256];
     int fd;                        /* shared memory object, or the pipe's owner socket */
     int listen_fd, conn_fd;        /* pipe: the listener while ConnectNamedPipe waits, the client */
     int timeout;                   /* pipe: nDefaultTimeOut */
@@ -106,7 +106,7 @@ static void unlock_namespace(int fd)
 static void object_path(char *path, const char *name)
 {
     char *p;
-    snprintf(path, 108, "/k32.%s", name);
+    snprintf(path, 256, "/k32.%s", name);
     for (p = path + 1; *p; p++)
         if (*p == '/') *p = '\\';
 }
@@ -115,7 +115,7 @@ static void object_path(char *path, const char *name)
    Without create, an object that nobody holds does not exist. */
 static struct kobj *open_named(enum kind kind, const char *name, size_t size, int create, int *fresh)
 {
-    char path[108];
+    char path[256];
     struct stat st;
     struct kobj *o;
     int lock, fd;
