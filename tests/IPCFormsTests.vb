@@ -1,9 +1,5 @@
 Public Class IPCFormsTests
 
-    Private Shared Sub Click(ByVal form As Form, ByVal button As String)
-        CType(FindControl(form, button), Button).PerformClick()
-    End Sub
-
     <Fact>
     Public Sub ServerAndClientWindowsTalkThroughTheirButtons()
         Using server As New IPC_Server_Sample.FMain(), client As New IPC_Client_Sample.FMain()

@@ -24,7 +24,7 @@ Public Class LauncherTests
         Using launcher As New IPCSamples.FMain()
             launcher.Show()
             CType(FindControl(launcher, "TabControl1"), TabControl).SelectedIndex = 2
-            CType(FindControl(launcher, "btn_Run_SharedEvent"), Button).PerformClick()
+            Click(launcher, "btn_Run_SharedEvent")
         End Using
 
         Dim started As Process = Nothing

@@ -3,10 +3,6 @@ Imports System.Threading
 
 Public Class SampleFormsTests
 
-    Private Shared Sub Click(ByVal form As Form, ByVal button As String)
-        CType(FindControl(form, button), Button).PerformClick()
-    End Sub
-
     Private Shared Function Raised(ByVal log As Control) As Integer
         Return Regex.Matches(log.Text, "Event raised!").Count
     End Function

@@ -26,4 +26,8 @@ Friend Module TestHelpers
         Return form.Controls.Find(name, True)(0)
     End Function
 
+    Public Sub Click(ByVal form As Form, ByVal button As String)
+        CType(FindControl(form, button), Button).PerformClick()
+    End Sub
+
 End Module
