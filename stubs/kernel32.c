@@ -73,11 +73,15 @@ static intptr_t add_handle(struct kobj *o)
     return h;
 }
 
+/* The object of a handle, closed or not; NULL for a value that no handle has. */
+static struct kobj *lookup(intptr_t h)
+{
+    return h > 0 && h % 4 == 0 && h / 4 <= MAX_HANDLES ? table[h / 4 - 1] : NULL;
+}
+
 static struct kobj *get_handle(intptr_t h, enum kind kind)
 {
-    struct kobj *o;
-    if (h <= 0 || h % 4 || h / 4 > MAX_HANDLES) return NULL;
-    o = table[h / 4 - 1];
+    struct kobj *o = lookup(h);
     return o && o->kind == kind && !o->closed ? o : NULL;
 }
 
@@ -304,11 +308,10 @@ intptr_t PulseEvent(intptr_t hEvent)
    pulse of an event. A handle closed while it waits ends the wait with WAIT_FAILED. */
 int WaitForSingleObject(intptr_t handle, int milliseconds)
 {
-    struct kobj *o = NULL;
+    struct kobj *o = lookup(handle);
     int32_t tid = (int32_t)syscall(SYS_gettid), seen, start = 0;
     long long deadline = now_ms() + (unsigned)milliseconds;
 
-    if (handle > 0 && handle % 4 == 0 && handle / 4 <= MAX_HANDLES) o = table[handle / 4 - 1];
     if (!o || !o->sync || o->closed) return WAIT_FAILED;
     if (o->kind == EVENT) start = __atomic_load_n(&o->sync->a, __ATOMIC_SEQ_CST);
     for (;;) {
@@ -544,8 +547,7 @@ int WaitNamedPipe(const char *name, int timeout)
 
 int CloseHandle(intptr_t handle)
 {
-    struct kobj *o = NULL;
-    if (handle > 0 && handle % 4 == 0 && handle / 4 <= MAX_HANDLES) o = table[handle / 4 - 1];
+    struct kobj *o = lookup(handle);
     pthread_mutex_lock(&table_lock);
     if (!o || o->closed) { pthread_mutex_unlock(&table_lock); errno = EBADF; return 0; }
     o->closed = 1;
