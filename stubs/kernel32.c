@@ -15,7 +15,6 @@
 #include <fcntl.h>
 #include <limits.h>
 #include <linux/futex.h>
-#include <poll.h>
 #include <stddef.h>
 #include <pthread.h>
 #include <stdint.h>
@@ -49,7 +48,6 @@ struct kobj {
     char name[256];
     int fd;                        /* shared memory object, or the pipe's owner socket */
     int listen_fd, conn_fd;        /* pipe: the listener while ConnectNamedPipe waits, the client */
-    int timeout;                   /* pipe: nDefaultTimeOut */
     size_t size;                   /* mapping */
     struct sync *sync;             /* stays mapped after close, for a wait still running */
 };
@@ -367,7 +365,8 @@ static int send_message(int fd, const void *buffer, int length)
     return n == (ssize_t)(1 + iov[1].iov_len);
 }
 
-/* The length of the message read, or -1 when the connection is closed or broken. */
+/* The length of the message read, or -1 when the connection is closed or broken, or when
+   the message does not fit the buffer (its rest is lost, as Windows' ERROR_MORE_DATA). */
 static int receive_message(int fd, void *buffer, int length)
 {
     char tag;
@@ -375,6 +374,7 @@ static int receive_message(int fd, void *buffer, int length)
     struct msghdr msg = { .msg_iov = iov, .msg_iovlen = 2 };
     ssize_t n;
     do n = recvmsg(fd, &msg, 0); while (n < 0 && errno == EINTR);
+    if (n >= 1 && (msg.msg_flags & MSG_TRUNC)) { errno = EMSGSIZE; return -1; }
     return n >= 1 ? (int)n - 1 : -1;
 }
 
@@ -400,18 +400,16 @@ intptr_t CreateNamedPipe(const char *name, int openMode, int pipeMode, int maxIn
     if (bind(fd, (struct sockaddr *)&addr, len) < 0) { close(fd); return INVALID_HANDLE_VALUE; }
     o = new_obj(PIPE);
     o->fd = fd;
-    o->timeout = defaultTimeout;
     snprintf(o->name, sizeof o->name, "%s", name);
     return add_handle(o);
 }
 
-/* Listens for one client, then waits until its message (or its hang-up) is there. */
+/* Listens until one client connects; its message may come later. */
 int ConnectNamedPipe(intptr_t hPipe, int overlapped)
 {
     struct kobj *o = get_handle(hPipe, PIPE);
     struct sockaddr_un addr;
     socklen_t len;
-    struct pollfd pfd;
     int listener, conn;
     if (!o || o->conn_fd >= 0) { errno = EBUSY; return 0; }
     len = pipe_address(&addr, "k32pipe:", o->name);
@@ -434,11 +432,7 @@ int ConnectNamedPipe(intptr_t hPipe, int overlapped)
     if (conn >= 0 && o->closed) { close(conn); conn = -1; }
     o->conn_fd = conn;
     pthread_mutex_unlock(&table_lock);
-    if (conn < 0) return 0;
-    pfd.fd = conn;
-    pfd.events = POLLIN;
-    while (poll(&pfd, 1, o->timeout > 0 ? o->timeout : -1) < 0 && errno == EINTR) ;
-    return 1;
+    return conn >= 0;
 }
 
 int DisconnectNamedPipe(intptr_t hPipe)

@@ -1,5 +1,6 @@
 Imports System.Collections.Concurrent
 Imports System.Text
+Imports System.Threading
 Imports OBTARIX.IPC
 Imports OBTARIX.IPC.Pipes
 
@@ -73,6 +74,30 @@ Public Class IPCServerClientTests
         got.Sort()
         Assert.Equal({"first|everybody", "second|everybody"}, got)
         Assert.Equal(0, _fromServer.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ClientsRegisterWhileTheServerSendsToAll()
+        _server.Start()
+        Dim done As New ManualResetEventSlim(False), failure As Exception = Nothing
+        Dim sending As New Thread(Sub()
+                                      Try
+                                          Do Until done.IsSet
+                                              _server.SendToAll(New Byte() {})
+                                          Loop
+                                      Catch ex As Exception
+                                          failure = ex
+                                      End Try
+                                  End Sub)
+        sending.Start()
+
+        For i As Integer = 1 To 5
+            Connected("many" & i)
+        Next
+        done.Set()
+        sending.Join()
+
+        Assert.Null(failure)
     End Sub
 
     <Fact>

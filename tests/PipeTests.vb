@@ -12,6 +12,10 @@ Public Class PipeTests
         e.OutBuffer = Encoding.UTF8.GetBytes("re: " & Encoding.UTF8.GetString(e.InBuffer))
     End Sub
 
+    Private Sub ReplyLong(ByVal sender As Object, ByRef e As PipeDataEventArgs)
+        e.OutBuffer = New Byte(63) {}
+    End Sub
+
     Private Sub CollectWhenReleased(ByVal sender As Object, ByRef e As PipeDataEventArgs)
         _release.Wait(10000)
         _received.Add(Encoding.UTF8.GetString(e.InBuffer))
@@ -26,6 +30,19 @@ Public Class PipeTests
             Dim answer As Byte() = New PipeSender(receiver.PipeName).Send(Encoding.UTF8.GetBytes("ping é"))
 
             Assert.Equal("re: ping é", Encoding.UTF8.GetString(answer))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReplyLongerThanTheSendersBufferEndsTheSendWithNothing()
+        Using receiver As New PipeReceiver(Unique("long"))
+            AddHandler receiver.DataReceived, AddressOf ReplyLong
+            receiver.Start()
+
+            Dim send As Task(Of Byte()) = Task.Run(Function() New PipeSender(receiver.PipeName, 8).Send(Encoding.UTF8.GetBytes("ping")))
+
+            Assert.True(send.Wait(20000), "the send kept trying")
+            Assert.Null(send.Result)
         End Using
     End Sub
 

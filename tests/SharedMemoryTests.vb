@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Threading
 Imports OBTARIX.IPC.SharedMemory
 
@@ -42,6 +43,52 @@ Public Class SharedMemoryTests
     End Sub
 
     <Fact>
+    Public Sub AnotherThreadReadsWhatTheCreatorWrote()
+        Dim name As String = Unique("thread")
+        Using creator As New SharedInteger(name)
+            creator.Write(42)
+
+            Dim read As Task(Of Integer) = Task.Run(Function()
+                                                        Using other As New SharedInteger(name)
+                                                            Return other.Read()
+                                                        End Using
+                                                    End Function)
+
+            Assert.True(read.Wait(10000), "the other thread still waits for the creator's mutex")
+            Assert.Equal(42, read.Result)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GlobalPrefixedAndPlainNamesMeetOnOneObject()
+        Dim name As String = Unique("global")
+        Using prefixed As New SharedString("Global\" & name, 16), plain As New SharedString(name, 16)
+            prefixed.Write("one object")
+            Assert.Equal("one object", plain.Read())
+        End Using
+
+        Using prefixed As New Signals.SharedEvent("Global\" & name), plain As New Signals.SharedEvent(name)
+            Dim raised As New ManualResetEventSlim(False)
+            AddHandler plain.EventRaised, Sub(s, e) raised.Set()
+            Assert.True(WaitFor(Function()
+                                    prefixed.[RaiseEvent]()
+                                    Return raised.Wait(100)
+                                End Function))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisposeUnmapsTheSharedView()
+        Dim name As String = Unique("unmap")
+        Dim value As New SharedInteger(name)
+        Assert.Contains(name & ".map", File.ReadAllText("/proc/self/maps"))
+
+        value.Dispose()
+
+        Assert.DoesNotContain(name & ".map", File.ReadAllText("/proc/self/maps"))
+    End Sub
+
+    <Fact>
     Public Sub WriteAndReadAreSignalledToTheOtherInstance()
         Dim name As String = Unique("signal")
         Using one As New SharedString(name, 32), other As New SharedString(name, 32)
@@ -61,10 +108,16 @@ Public Class SharedMemoryTests
     End Sub
 
     <Fact>
-    Public Sub RefusesTooLongStringsAndNothingObjects()
+    Public Sub RefusesTooLongValuesAndNothingObjects()
         Using text As New SharedString(Unique("short"), 4), item As New SharedObject(Unique("item"), 64)
             Assert.Equal("string lenght is bigger that memsize in constructor!", Assert.Throws(Of Exception)(Sub() text.Write("12345")).Message)
             Assert.Equal("Cannot write nothing as value.", Assert.Throws(Of Exception)(Sub() item.Write(Nothing)).Message)
+        End Using
+
+        Using bytes As New SharedByteArray(Unique("bytes"), 4)
+            bytes.Write(New Byte() {1, 2, 3, 4})
+            Assert.Throws(Of Exception)(Sub() bytes.Write(New Byte() {9, 9, 9, 9, 9}))
+            Assert.Equal(New Byte() {1, 2, 3, 4}, bytes.Read())
         End Using
     End Sub
 

@@ -112,7 +112,9 @@ Public Class IPCServer
 
             If sess IsNot Nothing Then
                 sess.Dispose()
-                Me._clientlist.Remove(sess)
+                SyncLock Me._clientlist
+                    Me._clientlist.Remove(sess)
+                End SyncLock
                 sess = Nothing
             End If
 
@@ -123,7 +125,9 @@ Public Class IPCServer
                 Dim cliclientthr As New Threading.Thread(AddressOf cliclient.StartSession)
                 cliclientthr.Start()
 
-                Me._clientlist.Add(cliclient)
+                SyncLock Me._clientlist
+                    Me._clientlist.Add(cliclient)
+                End SyncLock
 
                 e.OutBuffer = OBTARIX.IPC.Helper.UTF8StringToBytes("*OK")
             End If
@@ -140,14 +144,16 @@ Public Class IPCServer
         If Me._clientlist Is Nothing Then Return Nothing
 
         Dim obj As Object
-        For Each obj In Me._clientlist
-            Dim sess As IPCClientSession
+        SyncLock Me._clientlist
+            For Each obj In Me._clientlist
+                Dim sess As IPCClientSession
 
-            sess = obj
-            If sess.ClientName.ToLower = clientname.ToLower Then
-                Return sess.Send(buffer)
-            End If
-        Next
+                sess = obj
+                If sess.ClientName.ToLower = clientname.ToLower Then
+                    Return sess.Send(buffer)
+                End If
+            Next
+        End SyncLock
         Return Nothing
     End Function
 
@@ -155,11 +161,13 @@ Public Class IPCServer
         If Me._clientlist Is Nothing Then Return
 
         Dim obj As Object
-        For Each obj In Me._clientlist
-            Dim sess As IPCClientSession
-            sess = obj
-            sess.Send(buffer)
-        Next
+        SyncLock Me._clientlist
+            For Each obj In Me._clientlist
+                Dim sess As IPCClientSession
+                sess = obj
+                sess.Send(buffer)
+            Next
+        End SyncLock
     End Sub
 
     Public ReadOnly Property ServerName() As String
@@ -248,6 +256,7 @@ Class IPCClientSession
     End Sub
 
     Public Function Send(ByVal buffer() As Byte) As Byte()
+        If _sender Is Nothing Then Return Nothing
         Return _sender.Send(buffer)
     End Function
 

@@ -28,6 +28,7 @@ Public Class PipeReceiver
     Public Const DEF_PIPE_MODE As Integer = PIPE_TYPE_MESSAGE Or PIPE_READMODE_MESSAGE Or PIPE_WAIT
 
     Private Const PIPE_NAME_START As String = "\\.\pipe\"
+    Private Const ERROR_PIPE_CONNECTED As Integer = 535     'client se pripojil jeste pred ConnectNamedPipe
 
 #End Region
 
@@ -173,8 +174,8 @@ Public Class PipeReceiver
         'valide pipe nema prekrocit delku 209 znaku
         If _pipename Is Nothing OrElse _pipename.Length > 209 Then Throw New Exception("Pipe name is not valid!")
 
-        'vytvor objekt pipe
-        Dim secAttributes As SECURITY_ATTRIBUTES = CreateSecAttributes(True, "D:(OA;OI;GAFA;;;WD)")
+        'vytvor objekt pipe (pristup ma jen vlastnik, system a administratori)
+        Dim secAttributes As SECURITY_ATTRIBUTES = CreateSecAttributes(True, "D:(A;;GA;;;SY)(A;;GA;;;BA)(A;;GA;;;OW)")
         _hpipe = CreateNamedPipe(_pipename, openmode, pipemode,
             maxinstances, outbuffersize, inbuffersize, defaulttimeout, secAttributes)
 
@@ -266,21 +267,27 @@ Public Class PipeReceiver
     ''' </summary>
     Private Sub WaitForConnection()
         'Nekonecna smycka pro vstup dat od clientu
-        Dim intBytesReaded As Integer, intBytesWriten As Integer, intBytesToRead As Integer, arrBytesToRead() As Byte
+        Dim intBytesReaded As Integer, intBytesWriten As Integer, intBytesToRead As Integer, arrBytesToRead() As Byte, intWaits As Integer
         While Not _exitthread
             'povol prichozi spojeni
             _iswaitingforconnection = True
 
             'ceka na prijeti pozadavku (je vytvorena ali neni otevrena)
-            If ConnectNamedPipe(_hpipe, False) Then
+            If ConnectNamedPipe(_hpipe, False) OrElse Marshal.GetLastWin32Error = ERROR_PIPE_CONNECTED Then
                 If _exitthread Then
                     'rozved spojení
                     DisconnectNamedPipe(_hpipe)
                     Exit While
                 End If
 
-                'zkus navazat spojeni s clientem
+                'zkus navazat spojeni s clientem (data mohou prijit az chvili po pripojeni, cekej na ne az 1 s)
                 intBytesToRead = WaitingDataSize(_hpipe)
+                intWaits = 0
+                While intBytesToRead = 0 AndAlso intWaits < 100
+                    Thread.Sleep(10)
+                    intWaits += 1
+                    intBytesToRead = WaitingDataSize(_hpipe)
+                End While
                 If intBytesToRead > 0 Then
                     'naplnit bufferem
                     ReDim arrBytesToRead(intBytesToRead - 1)

@@ -120,8 +120,12 @@ Public Class PipeSender
                     'vrat data ktera prisla zpet
                     bConnectTrying = False
                 Else
-                    'pokud se nepodarilo, tak zrus buffer dat
+                    'pokud se nepodarilo, tak zrus buffer dat a zkousej dal
                     bReceiveBuffer = Nothing
+                    intTryToSend += 1
+
+                    'pokud uz neni sance odesilat data ukonci zkousky
+                    If intTryToSend > _trytosendcount Then Exit While
                 End If
             Else
                 'pockej chvilicku a zkousej dal

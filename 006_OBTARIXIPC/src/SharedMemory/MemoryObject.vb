@@ -63,7 +63,7 @@ Public MustInherit Class MemoryObject
     ''' Win32 API-ukonci mapovani sdilene pameti
     ''' </summary>
     <DllImport("kernel32", SetLastError:=True)> _
-    Private Shared Function UnmapViewOfFile(ByRef lpBaseAddress As IntPtr) As Integer
+    Private Shared Function UnmapViewOfFile(ByVal lpBaseAddress As IntPtr) As Integer
     End Function
 
     ''' <summary>
@@ -194,10 +194,10 @@ Public MustInherit Class MemoryObject
         _intSemaphoresCount = maxsemaphorescount
 
         'nastav Global, pokud neni
-        If sharedname.ToLower.IndexOf("global//") > -1 Then
+        If sharedname.ToLower.IndexOf("global\") > -1 Then
             _sharedname = sharedname
         Else
-            _sharedname = "Global//" & sharedname
+            _sharedname = "Global\" & sharedname
         End If
 
         'namapuj pamet
@@ -247,8 +247,9 @@ Public MustInherit Class MemoryObject
     ''' namapuje do pameti
     ''' </summary>
     Private Sub MemoryMap(ByVal strShareName As String, ByVal intSize As Integer)
+        Dim saAttr As SECURITY_ATTRIBUTES
         Try
-            Dim saAttr As SECURITY_ATTRIBUTES = CreateSecAttributes(True, "D:(OA;OI;GAFA;;;WD)")
+            saAttr = CreateSecAttributes(True, "D:(OA;OI;GAFA;;;WD)")
 
             'namapuj pamet
             If _hwndFileMap.Equals(IntPtr.Zero) Then
@@ -293,6 +294,7 @@ Public MustInherit Class MemoryObject
             LocalFree(saAttr.lpSecurityDescriptor)
         Catch ex As Exception
             'ukonci mapovani
+            LocalFree(saAttr.lpSecurityDescriptor)
             UnmapViewOfFile(_hwndFileMapView)
             CloseHandle(_hwndFileMap)
             CloseHandle(_hwndMutex)
@@ -376,6 +378,9 @@ Public MustInherit Class MemoryObject
             _event_write.RaiseEvent()
             Return
         End If
+
+        'data musi byt v namapovanem prostoru
+        If Data.Length > _mapsize - SIZE_INTEGER Then Throw New Exception("Data length is bigger than the shared memory size!")
 
         Dim bData() As Byte
         Try

@@ -54,8 +54,8 @@ Namespace Signals
             Me._sharedname = sharedname
             ' The check ignores case and matches the prefix anywhere in the name, not only at the
             ' start. Both programs must end up with the same final name to share the event.
-            If sharedname.ToLower.IndexOf("global//") <= -1 Then
-                Me._sharedname = "Global//" & sharedname
+            If sharedname.ToLower.IndexOf("global\") <= -1 Then
+                Me._sharedname = "Global\" & sharedname
             Else
                 Me._sharedname = sharedname
             End If
