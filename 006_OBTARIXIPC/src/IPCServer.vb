@@ -41,12 +41,12 @@ Public Class IPCServer
 
         Try
             Me._pipesrvreg = New PipeReceiver(Me._servername,
-                                                CInt(&H80000003),
-                                                CInt(6),
-                                                CInt(255),
-                                                CInt(2048),
-                                                CInt(2048),
-                                                CInt(30000))
+                                                PipeReceiver.DEF_OPEN_MODE,
+                                                PipeReceiver.DEF_PIPE_MODE,
+                                                255,
+                                                2048,
+                                                2048,
+                                                30000)
         Catch ex As Exception
             Throw New Exception("Cannot start server!", ex)
         End Try
@@ -64,13 +64,8 @@ Public Class IPCServer
         If Me._isworking Then
             Me._isworking = Not _pipesrvreg.Stop()
 
-            Dim obj As Object
-            For Each obj In Me._clientlist
-                Dim sess As IPCClientSession
-
-                sess = obj
+            For Each sess As IPCClientSession In Me._clientlist
                 sess.Dispose()
-                sess = Nothing
             Next
 
             InternalDestroy()
@@ -81,8 +76,7 @@ Public Class IPCServer
 
     Private Sub _pipesrvreg_DataReceived(ByVal sender As Object, ByRef e As OBTARIX.IPC.Pipes.PipeDataEventArgs) Handles _pipesrvreg.DataReceived
 
-        Dim buff As String = OBTARIX.IPC.Helper.UTF8BytesToString(e.InBuffer)
-        Dim commandstring As String = buff
+        Dim commandstring As String = OBTARIX.IPC.Helper.UTF8BytesToString(e.InBuffer)
 
         Dim commands As String()
         commands = commandstring.Split(New Char() {":"c})
@@ -100,9 +94,7 @@ Public Class IPCServer
             Dim sess As IPCClientSession = Nothing
 
             SyncLock Me._clientlist
-                Dim obj As Object
-                For Each obj In Me._clientlist
-                    Dim asess As IPCClientSession = obj
+                For Each asess As IPCClientSession In Me._clientlist
                     If asess.ClientName.ToLower = clientname.ToLower Then
                         sess = asess
                         Exit For
@@ -143,12 +135,8 @@ Public Class IPCServer
     Public Function Send(ByVal clientname As String, ByVal buffer() As Byte) As Byte()
         If Me._clientlist Is Nothing Then Return Nothing
 
-        Dim obj As Object
         SyncLock Me._clientlist
-            For Each obj In Me._clientlist
-                Dim sess As IPCClientSession
-
-                sess = obj
+            For Each sess As IPCClientSession In Me._clientlist
                 If sess.ClientName.ToLower = clientname.ToLower Then
                     Return sess.Send(buffer)
                 End If
@@ -160,11 +148,8 @@ Public Class IPCServer
     Public Sub SendToAll(ByVal buffer() As Byte)
         If Me._clientlist Is Nothing Then Return
 
-        Dim obj As Object
         SyncLock Me._clientlist
-            For Each obj In Me._clientlist
-                Dim sess As IPCClientSession
-                sess = obj
+            For Each sess As IPCClientSession In Me._clientlist
                 sess.Send(buffer)
             Next
         End SyncLock
@@ -198,12 +183,12 @@ Class IPCClientSession
     Friend Sub StartSession()
         Try
             _receiver = New PipeReceiver(ClientName & "_snd",
-                                         CInt(&H80000003),
-                                         CInt(6),
-                                         CInt(255),
-                                         CInt(2048),
-                                         CInt(2048),
-                                         CInt(30000))
+                                         PipeReceiver.DEF_OPEN_MODE,
+                                         PipeReceiver.DEF_PIPE_MODE,
+                                         255,
+                                         2048,
+                                         2048,
+                                         30000)
             _receiver.Start()
         Catch ex As Exception
         End Try
@@ -319,12 +304,12 @@ Public Class IPCClient
 
             Try
                 _receiver = New PipeReceiver(Me._clientname & "_rcv",
-                                            CInt(&H80000003),
-                                            CInt(6),
-                                            CInt(255),
-                                            CInt(2048),
-                                            CInt(2048),
-                                            CInt(30000))
+                                            PipeReceiver.DEF_OPEN_MODE,
+                                            PipeReceiver.DEF_PIPE_MODE,
+                                            255,
+                                            2048,
+                                            2048,
+                                            30000)
                 _receiver.Start()
             Catch ex As Exception
                 Throw New Exception("Cannot register client!", ex)
