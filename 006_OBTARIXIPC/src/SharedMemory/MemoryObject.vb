@@ -262,7 +262,7 @@ Public MustInherit Class MemoryObject
             End If
 
             'namapuj misto do naseho adr. prostoru
-            _hwndFileMapView = MapViewOfFile(_hwndFileMap, FILE_MAP_ALL_ACCESS, MAP_SIZE_HIGH, _
+            _hwndFileMapView = MapViewOfFile(_hwndFileMap, FILE_MAP_ALL_ACCESS, OFFSET_HIGH, _
                 OFFSET_LOW, intSize)
 
             'zkontroluj, zda-li existuje mapa pameti
@@ -318,14 +318,13 @@ Public MustInherit Class MemoryObject
                 intReturn = WaitForSingleObject(_hwndMutex, WAIT_MAX_MUTEX)
 
                 'pokud se to nepovedlo, tak vem dalsi takt
-                If intReturn <> 0 Then Sleep(SLEEP_TIME)
-            Loop Until intReturn = 0
+                If intReturn <> WAIT_OBJECT Then Sleep(SLEEP_TIME)
+            Loop Until intReturn = WAIT_OBJECT
 
             'uzamkni semafory
-            intReturn = SEMAPHORE_ACCESS_FULL
             Do
                 intReturn = WaitForSingleObject(_hwndSemaphore, SEMAPHORE_WAIT_MAX)
-            Loop Until intReturn = 0
+            Loop Until intReturn = WAIT_OBJECT
 
             'uvolni mutex
             ReleaseMutex(_hwndMutex)
@@ -403,13 +402,13 @@ Public MustInherit Class MemoryObject
             Do
                 'cekej na mutex
                 intReturn = WaitForSingleObject(_hwndMutex, WAIT_MAX_MUTEX)
-            Loop Until intReturn = 0
+            Loop Until intReturn = WAIT_OBJECT
 
             'uzamkni semafory
             Dim intSema As Integer
             Do
                 intReturn = WaitForSingleObject(_hwndSemaphore, SEMAPHORE_WAIT_MAX)
-                If intReturn = 0 Then
+                If intReturn = WAIT_OBJECT Then
                     ReleaseSemaphore(_hwndSemaphore, 1, intSema)
                     'pokud je to posledni, tak vyskoc
                     If intSema = _intSemaphoresCount - 1 Then Exit Do
@@ -441,11 +440,10 @@ Public MustInherit Class MemoryObject
 
             'uzamkni semafory
             Dim intSema As Integer
-            intReturn = SEMAPHORE_ACCESS_FULL
             Do
                 intReturn = WaitForSingleObject(_hwndSemaphore, SEMAPHORE_WAIT_MAX)
 
-                If intReturn = 0 Then
+                If intReturn = WAIT_OBJECT Then
                     ReleaseSemaphore(_hwndSemaphore, 1, intSema)
                     'pokud je to posledni, tak vyskoc
                     If intSema = _intSemaphoresCount - 1 Then Exit Do
@@ -484,10 +482,9 @@ Public MustInherit Class MemoryObject
             Loop Until intReturn = WAIT_OBJECT
 
             'uzamkni semafory
-            intReturn = SEMAPHORE_ACCESS_FULL
             Do
                 intReturn = WaitForSingleObject(_hwndSemaphore, SEMAPHORE_WAIT_MAX)
-            Loop Until intReturn = 0
+            Loop Until intReturn = WAIT_OBJECT
 
             'uvolni mutex
             ReleaseMutex(_hwndMutex)

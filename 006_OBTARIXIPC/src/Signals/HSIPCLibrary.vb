@@ -615,7 +615,6 @@ Namespace SharedMemory
         Public Function Read() As Boolean
             Dim v_value As Boolean
             Dim v_bytes As Byte() = MyBase.MemoryRead()
-            Dim v_default As Boolean = False
             If v_bytes IsNot Nothing Then
                 Try
                     v_value = BitConverter.ToBoolean(v_bytes, 0)
