@@ -62,7 +62,7 @@ Public Class FMain
 		' dereference it.
 		StopServer()
 
-		If (Not (_server) Is Nothing) Then
+		If _server IsNot Nothing Then
 			RemoveHandler _server.ClientDataReceived, AddressOf _server_ClientDataReceived
 			_server.Dispose()
 			_server = Nothing
@@ -92,7 +92,7 @@ Public Class FMain
 	'stop server
 	Private Sub StopServer()
 
-		If (Not (_server) Is Nothing) Then
+		If _server IsNot Nothing Then
 
 			If (_server.Stop()) Then
 				Me.AppendInfo("IPCServer 'mytestserver' stopped")
@@ -137,7 +137,7 @@ Public Class FMain
 
 	'bytes to string
 	Private Function BytesToString(ByVal buffer As Byte()) As String
-		If (Not (buffer) Is Nothing) Then
+		If buffer IsNot Nothing Then
 			Return System.Text.Encoding.UTF8.GetString(buffer)
 		Else
 			Return String.Empty
